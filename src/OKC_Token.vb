@@ -406,7 +406,7 @@ Public Class OKC_Token
             Dim pay As PaymentItem = New PaymentItem
             pay.isVoid = True
             Dim ret As Integer
-            ret = communication.sendPayment(JsonConvert.SerializeObject(pay))
+            ret = communication.sendPayment(_JsonFromPayment(pay))
             If ret = 1 Then
                 evrak_belgeiptal = "0"
             Else
@@ -510,7 +510,7 @@ Public Class OKC_Token
             sepet = Nothing
         End If
 
-        evrak_sepetyazdir = sonuc
+        evrak_sepetyazdir = IIf(gond = "0", sonuc, gond)
     End Function
 
 
@@ -790,7 +790,7 @@ Public Class OKC_Token
         'Sepeti alıp Json formatında POSCommunication kütüphanesine yolluyoruz
         'eğer cihaz bağlı ise sepeti yollamayı deniyor ve 1 (Başarılı), sepet cihaz bağlı değilse sıraya eklenir ve 0
         'döndürür sonra otomatik olarak serialInCallback ile bize gönderir. Gönderirken hata olursa itemId değeri gelir.
-        Dim sonuc As Integer = communication.sendBasket(JsonConvert.SerializeObject(sepet))
+        Dim sonuc As Integer = communication.sendBasket(_JsonFromBasket(sepet))
         ' sendBasket returns 1 when the basket was sent and 0 when the device is absent and the
         ' basket was queued. Any other value is the itemId the device rejected, and it is handed
         ' back to the caller as that number.

@@ -1,0 +1,2 @@
+Public Class Frm_Gmp3Test
+End Class
