@@ -195,7 +195,7 @@ Public Class OKC_Token
             Exit Function
         End If
         sepet = New Basket
-        sepet.basketID = New Guid().ToString()
+        sepet.basketID = Guid.NewGuid().ToString()
 
         sepet.createInvoice = False
 
@@ -215,7 +215,7 @@ Public Class OKC_Token
             Exit Function
         End If
         sepet = New Basket
-        sepet.basketID = New Guid().ToString()
+        sepet.basketID = Guid.NewGuid().ToString()
 
         sepet.createInvoice = False
 
@@ -241,14 +241,14 @@ Public Class OKC_Token
             Exit Function
         End If
         sepet = New Basket
-        sepet.basketID = New Guid().ToString()
+        sepet.basketID = Guid.NewGuid().ToString()
 
         sepet.createInvoice = False
 
 
         'documentType(0: Satisfisi, 9000: Avansmakbuzu, 9001: Odemekanalimakbuzu, 9002: Kasagirismakbuzu, 9003:
         'Giderpusulasi, 9004: Telesatisfis, 9005: Efatura, 9006: Eirsaliye, 9007: Earsivfatura, 9008: Ticketfis)
-        sepet.documentType = 9006
+        sepet.documentType = 9005
         sepet.isWayBill = False
         sepet.isVoid = False
         musteri = New CustomerInfo
@@ -269,7 +269,7 @@ Public Class OKC_Token
             Exit Function
         End If
         sepet = New Basket
-        sepet.basketID = New Guid().ToString()
+        sepet.basketID = Guid.NewGuid().ToString()
 
         sepet.createInvoice = False
 
@@ -302,7 +302,7 @@ Public Class OKC_Token
         sepet = New Basket
         Dim customer As CustomerInfo
         customer = New CustomerInfo
-        sepet.basketID = New Guid().ToString()
+        sepet.basketID = Guid.NewGuid().ToString()
 
         sepet.createInvoice = False
         'documentType(0: Satisfisi, 9000: Avansmakbuzu, 9001: Odemekanalimakbuzu, 9002: Kasagirismakbuzu, 9003:
@@ -341,7 +341,7 @@ Public Class OKC_Token
         bilgi.documentDate = tarih
         ' Here series and number are joined without a separator: "A" and "123" give "A123".
         bilgi.documentNo = seri & sirano
-        sepet.basketID = New Guid().ToString()
+        sepet.basketID = Guid.NewGuid().ToString()
 
         sepet.createInvoice = False
         'documentType(0: Satisfisi, 9000: Avansmakbuzu, 9001: Odemekanalimakbuzu, 9002: Kasagirismakbuzu, 9003:
@@ -488,17 +488,22 @@ Public Class OKC_Token
             Exit Function
         End If
 
+        ' Cleared so that the wait below ends on this basket's own answer.
+        sonuc = Nothing
         Dim gond = sepetgonder(sepet)
 
 
         If gond = "0" Then
+            ' Waits until the answer arrives, at most 180000 sleeps of 1 ms (about three minutes).
             Dim sira As Integer = 0
             Do
                 If sonuc Is Nothing Then
                     Thread.Sleep(1)
+                Else
+                    Exit Do
                 End If
                 sira = sira + 1
-                If sira > 1080000000 Then
+                If sira > 180000 Then
                     Exit Do
                 End If
             Loop
@@ -627,14 +632,17 @@ Public Class OKC_Token
 
             ret = communication.sendPayment(_JsonFromPayment(pay))
             If ret = 1 Then
+                ' Waits as evrak_sepetyazdir does, for this payment's answer.
                 Dim sira As Integer = 0
 
                 Do
                     If sonuc Is Nothing Then
                         Thread.Sleep(1)
+                    Else
+                        Exit Do
                     End If
                     sira = sira + 1
-                    If sira > 1080000000 Then
+                    If sira > 180000 Then
                         Exit Do
                     End If
                 Loop
@@ -694,7 +702,19 @@ Public Class OKC_Token
             odeme_iptal = "YOK"
 
         ElseIf okcmodel = "300TR" Then
+            If sepet Is Nothing Then
+                Return "Belge Başlatılmamış"
+            End If
             sepet.isVoid = True
+            ' Payments on a 300TR are already on the device, so the cancel goes out as a void
+            ' payment, as in evrak_belgeiptal.
+            Dim pay As PaymentItem = New PaymentItem
+            pay.isVoid = True
+            If communication.sendPayment(_JsonFromPayment(pay)) = 1 Then
+                odeme_iptal = "0"
+            Else
+                odeme_iptal = "İptal Gönderilemedi"
+            End If
         End If
     End Function
     '==========================================PROGRAM============================================

@@ -49,6 +49,13 @@ Public Class IslerTest
         Assert.Equal("1234567890", sepet.customerInfo.taxID)
         Assert.Equal("A-123", sepet.infoReceiptInfo.serialNo)
 
+        Assert.Equal("0", okc.tip_efatura("1234567890", "A", "124", "18.12.2026", "TL"))
+        okc.evrak_satirsatis("EKMEK", "", "1", "1", "25", "False", "", "", "")
+        Assert.Equal("0", okc.evrak_sepetyazdir())
+        Assert.Equal(9005, sonsepet().documentType)
+        ' Each basket gets its own id.
+        Assert.NotEqual(sepet.basketID, sonsepet().basketID)
+
         Assert.Equal("0", okc.tip_tahsilat("ALİ", "111", "150.5", "B", "7", "18.12.2026"))
         okc.odeme_nakit("150.5", "", "", "", "")
         Assert.Equal("0", okc.evrak_sepetyazdir())
@@ -116,14 +123,15 @@ Public Class IslerTest
     End Sub
 
     <Fact>
-    Sub odeme_iptal_300tr_sepeti_iptal_eder()
+    Sub odeme_iptal_300tr_iptal_odemesi_gonderir()
         Assert.Equal("YOK", satis(0).odeme_iptal("1"))
 
         Dim okc As OKC = satis(1)
         okc.evrak_sepetyazdir()
-        okc.odeme_iptal("1")
-        Assert.Equal("0", okc.evrak_sepetyazdir())
-        Assert.True(sonsepet().isVoid)
+        Assert.Equal("0", okc.odeme_nakit("10", "", "", "", ""))
+        Assert.Equal("0", okc.odeme_iptal("1"))
+        ' The device closed the document on the void payment, so the basket is gone.
+        Assert.Equal("Belge Başlatılmamış", okc.odeme_iptal("1"))
     End Sub
 
     <Fact>
