@@ -706,15 +706,9 @@ Public Class OKC_Token
                 Return "Belge Başlatılmamış"
             End If
             sepet.isVoid = True
-            ' Payments on a 300TR are already on the device, so the cancel goes out as a void
-            ' payment, as in evrak_belgeiptal.
-            Dim pay As PaymentItem = New PaymentItem
-            pay.isVoid = True
-            If communication.sendPayment(_JsonFromPayment(pay)) = 1 Then
-                odeme_iptal = "0"
-            Else
-                odeme_iptal = "İptal Gönderilemedi"
-            End If
+            ' Payments on a 300TR are already on the device, so the cancel goes out as
+            ' evrak_belgeiptal's void payment.
+            odeme_iptal = evrak_belgeiptal()
         End If
     End Function
     '==========================================PROGRAM============================================
