@@ -97,10 +97,10 @@ Public Class OKC_Token
         End If
         Dim info As FiscalInfo = _FiscalInfoFromJson(communication.getFiscalInfo)
         Dim departman As List(Of Section) = info.sections
-        Dim person As String
+        Dim liste As String
         ' Result format: model, then one entry per section as "no|ratio|name|limit|meal~". For
         ' example, "X30TR~1|0.2|GIDA|0|False~".
-        person = okcmodel & "~"
+        liste = okcmodel & "~"
         ' Errors while reading sections are swallowed, so the caller gets whatever part of the
         ' string was built before the failure.
         Try
@@ -115,11 +115,11 @@ Public Class OKC_Token
                 ' Section type 0 is a normal department. Any other type is flagged as a meal
                 ' department.
                 deps(i1).yemek = IIf(departman.Item(i1).type = 0, False, True)
-                person = person & deps(i1).kdvid & "|" & deps(i1).kdvorani & "|" & deps(i1).isim & "|" & deps(i1).limit & "|" & deps(i1).yemek & "~"
+                liste = liste & deps(i1).kdvid & "|" & deps(i1).kdvorani & "|" & deps(i1).isim & "|" & deps(i1).limit & "|" & deps(i1).yemek & "~"
             Next
         Catch ex As Exception
         End Try
-        yazarkasabilgial = person
+        yazarkasabilgial = liste
     End Function
     '________________________________________________________________________________________
 
@@ -368,7 +368,7 @@ Public Class OKC_Token
     End Function
     '_______________________________BELGEYE YAZDIR____________________________________________
     Public Overrides Function evrak_aratoplam() As String
-        Dim kalanopera As Double
+        Dim kalan As Double
         If Not cihazbagli Then
             evrak_aratoplam = "Cihaz Bağlantısı Sağlanmalı"
             Exit Function
@@ -377,15 +377,15 @@ Public Class OKC_Token
             evrak_aratoplam = "0"
             Exit Function
         End If
-        Dim taxfreeamount As Double = 0.0
+        Dim odenen As Double = 0.0
         For f As Integer = 0 To sepet.paymentItems.Count - 1
-            taxfreeamount = taxfreeamount + sepet.paymentItems.Item(f).amount
+            odenen = odenen + sepet.paymentItems.Item(f).amount
         Next
         ' Amount still to pay, in hundredths: line total minus payments so far, plus any tax-free
         ' amount of a receipt voucher. Price 5000 with payments of 2000 and no tax-free amount
         ' gives 3000, returned as "30".
-        kalanopera = sepet.calculatePrice - taxfreeamount + sepet.taxFreeAmount
-        evrak_aratoplam = kalanopera / 100
+        kalan = sepet.calculatePrice - odenen + sepet.taxFreeAmount
+        evrak_aratoplam = kalan / 100
     End Function
     Public Overrides Function evrak_satiriptal(ByVal satir As String) As String
         evrak_satiriptal = "YOK"
@@ -743,7 +743,7 @@ Public Class OKC_Token
     ''' Also refills deps. Errors are swallowed and return the sections read so far.
     ''' </summary>
     Public Overrides Function programlama_departmanlistesi() As String
-        Dim person As String = "Departmanlar---"
+        Dim liste As String = "Departmanlar---"
         Dim i1 As Integer = 0
 
         Try
@@ -753,21 +753,21 @@ Public Class OKC_Token
             ReDim deps(departman.Count)
 
             For i1 = 0 To departman.Count - 1
-                logla(person)
+                logla(liste)
                 deps(i1).kdvid = departman.Item(i1).sectionNo
                 deps(i1).kdvorani = IIf(departman.Item(i1).taxPercent = 0, 0, departman.Item(i1).taxPercent / 100)
 
                 deps(i1).isim = departman.Item(i1).name.ToString
                 deps(i1).limit = departman.Item(i1).limit
                 deps(i1).yemek = IIf(departman.Item(i1).type = 0, False, True)
-                person = person & deps(i1).kdvid & "|" & deps(i1).kdvorani & "|" & deps(i1).isim & "|" & deps(i1).limit & "|" & deps(i1).yemek & "~"
+                liste = liste & deps(i1).kdvid & "|" & deps(i1).kdvorani & "|" & deps(i1).isim & "|" & deps(i1).limit & "|" & deps(i1).yemek & "~"
             Next
         Catch ex As Exception
-            programlama_departmanlistesi = person
+            programlama_departmanlistesi = liste
             Exit Function
         End Try
 
-        programlama_departmanlistesi = person
+        programlama_departmanlistesi = liste
     End Function
     Public Overrides Function programlama_departmanyaz(ByVal departmanlar As String) As String
         programlama_departmanyaz = "YOK"
@@ -804,20 +804,20 @@ Public Class OKC_Token
         'Sepeti alıp Json formatında POSCommunication kütüphanesine yolluyoruz
         'eğer cihaz bağlı ise sepeti yollamayı deniyor ve 1 (Başarılı), sepet cihaz bağlı değilse sıraya eklenir ve 0
         'döndürür sonra otomatik olarak serialInCallback ile bize gönderir. Gönderirken hata olursa itemId değeri gelir.
-        Dim sonuc As Integer = communication.sendBasket(_JsonFromBasket(sepet))
+        Dim ret As Integer = communication.sendBasket(_JsonFromBasket(sepet))
         ' sendBasket returns 1 when the basket was sent and 0 when the device is absent and the
         ' basket was queued. Any other value is the itemId the device rejected, and it is handed
         ' back to the caller as that number.
-        If sonuc = 1 Then
+        If ret = 1 Then
             'sepet başarılı bir şekilde gönderildi ise direk kullanıcıya sepet başarıyla gönderildi mesajı verilebilir
             Return "0" 'sepet başarılı'
-        ElseIf sonuc = 0 Then
+        ElseIf ret = 0 Then
             'cihaz bağlı değil ise sepet sıraya eklenir bağlantı sağlandığı anda gönderilir
             'kullanıcı bu durumda sepeti göndermeyi bir süre bekletebilir
             Return "POS cihazı bağlantısı bulunamadı, gönderdiğiniz sepet sıraya eklendi bağlantı sağlandığında gönderilecek."
         Else
             'sepet gönderilemez fakat pos tarafından reddedilir ise bize dönen değer bir int tipinde itemId değeridir
-            Return sonuc
+            Return ret
         End If
     End Function
     ''' <summary>
@@ -947,7 +947,7 @@ Public Class OKC_Token
         Return info
     End Function
 
-    Private Function uft8str(ByVal str) As String
+    Private Function utf8str(ByVal str) As String
         str = System.Text.Encoding.UTF8.GetString(System.Text.Encoding.Default.GetBytes(str))
         Return str
     End Function
