@@ -277,7 +277,6 @@ Public Class OKC_Token
         'documentType(0: Satisfisi, 9000: Avansmakbuzu, 9001: Odemekanalimakbuzu, 9002: Kasagirismakbuzu, 9003:
         'Giderpusulasi, 9004: Telesatisfis, 9005: Efatura, 9006: Eirsaliye, 9007: Earsivfatura, 9008: Ticketfis)
         sepet.documentType = 9007
-        sepet.isVoid = False
         sepet.isWayBill = False
         sepet.isVoid = False
         musteri = New CustomerInfo
@@ -580,7 +579,6 @@ Public Class OKC_Token
             odeme = "Belge Başlatılmamış"
             Exit Function
         End If
-        Dim kalanopera As Double = 0.0
         If Not mesaj1 = "" Then
             okcmesaj(mesaj1)
         End If
@@ -845,7 +843,6 @@ Public Class OKC_Token
                             ' first one requested, the caller gets "0~" followed by the type
                             ' actually used, for example "0~3".
                             If Not sepet.paymentItems.Item(0).type = belgebilgisi.paymentItems(0).type Then
-                                sepet = New Basket
                                 sonuc = "0~" & belgebilgisi.paymentItems(0).type
 
                                 sepet = Nothing
@@ -896,10 +893,8 @@ Public Class OKC_Token
     Public Function _deviceStateCallback(isConnected As Boolean, <MarshalAs(UnmanagedType.BStr)> id As String)
         Task.Run(Sub()
 
-                     Dim idd As String = String.Copy(id)
-
-                     cihazbaglistr = String.Copy(isConnected.ToString)
-                     okcseri = idd
+                     cihazbaglistr = isConnected.ToString
+                     okcseri = String.Copy(id)
                      If isConnected = True Then
                          OKC_Token.cihazbagli = True
                      Else
